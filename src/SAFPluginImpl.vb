@@ -34,14 +34,14 @@ Public Class SAFPluginImpl
 
         'Get net plugins from filesystem
         lDir = Reflection.Assembly.GetAssembly(GetType(SAFPluginImpl)).Location
-        ' Keeps the trailing backslash, so a file name can be appended directly.
-        lDir = Left$(lDir, InStrRev(lDir, "\", , vbTextCompare))
+        ' Keeps the trailing directory separator, so a file name can be appended directly.
+        lDir = Left$(lDir, InStrRev(lDir, IO.Path.DirectorySeparatorChar, , vbTextCompare))
         lVB6PluginTypes = New HashSet(Of IPluginTypeInfoNET)
         lVB6PluginTypeClasses = New List(Of String)
 
         For Each lSAFPluginFile In System.IO.Directory.GetFiles(lDir, "*.dll", IO.SearchOption.TopDirectoryOnly)
             lFileName = lSAFPluginFile.ToUpper
-            lFileName = Mid(lSAFPluginFile, InStrRev(lSAFPluginFile, "\", , vbTextCompare) + 1)
+            lFileName = Mid(lSAFPluginFile, InStrRev(lSAFPluginFile, IO.Path.DirectorySeparatorChar, , vbTextCompare) + 1)
             lFileExt = Right(lFileName, 4)
             ' Under Option Compare Text, the = and <> tests ignore case, but StartsWith is a
             ' String method and is not affected by it.
@@ -136,7 +136,7 @@ Public Class SAFPluginImpl
 
         'Try to get the .net plugin if it exists
         lFileName = Reflection.Assembly.GetAssembly(GetType(SAFPluginImpl)).Location
-        lFileName = Left$(lFileName, InStrRev(lFileName, "\", , vbTextCompare))
+        lFileName = Left$(lFileName, InStrRev(lFileName, IO.Path.DirectorySeparatorChar, , vbTextCompare))
         ' Name is expected as Library.Class. For example, Foo.Bar gives Foo.dll in this folder,
         ' type Mellaria.SAF.Foo.DefaultPlugin, and class name Bar passed to the plugin.
         lPluginFile = Left$(Name, InStr(Name, ".")) & "dll"
