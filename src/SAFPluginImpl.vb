@@ -96,6 +96,12 @@ Public Class SAFPluginImpl
             End If
         Next
 
+        ' A missing older plugin list leaves only the .NET types in the result.
+        Try
+            lSAFPlugins = CreateObject("SAFPlugin.SAFPluginImpl")
+        Catch
+        End Try
+
         'copy vb6 plugin types not superseded by a .net plugin to the list
         If lSAFPlugins IsNot Nothing Then
             ' A failure while reading the older plugin types leaves only the .NET types in the
@@ -148,7 +154,7 @@ Public Class SAFPluginImpl
             lPluginAssembly = mPlugins(lPluginFile)
         Else
             ' An assembly loaded here is not added to mPlugins, and a load failure leaves
-            ' lPluginAssembly as Nothing, so the method returns Nothing.
+            ' lPluginAssembly as Nothing, so the older component plugin is tried.
             If IO.File.Exists(lPluginFile) Then
                 Try
                     lPluginAssembly = Reflection.Assembly.LoadFrom(lPluginFile)
@@ -164,7 +170,9 @@ Public Class SAFPluginImpl
         End If
 
         If lSAFPlugin Is Nothing Then 'Not a .net plugin
+            ' A creation failure leaves lSAFPlugin as Nothing, so the method returns Nothing.
             Try
+                lSAFPlugin = New SAFPluginImportExportImpl(Name, Language)
             Catch
             End Try
 

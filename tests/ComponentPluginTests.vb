@@ -1,0 +1,56 @@
+Imports Mellaria.SAF.SAFTypeLibNET
+Imports Xunit
+
+Public Class ComponentPluginTests
+
+    Private ReadOnly mPlugins As ISAFPluginNET = New SAFPluginImpl
+
+    <Fact>
+    Public Sub PluginTypesListsTheOlderTypesThatNoNETTypeReplaces()
+        Dim lTypes = mPlugins.PluginTypes
+        Dim lWriter = lTypes.Single(Function(t) t.ClassName = "Legacy.Writer")
+
+        Assert.False(lWriter.IsNETPlugin)
+        Assert.Equal(SAFPluginTypeEnum.sPluginExport, lWriter.PluginType)
+        Assert.Equal({"Document", "Item"}, lWriter.SupportedSAFTypes)
+        Assert.Equal(New Dictionary(Of SAFLanguageEnum, String) From {{SAFLanguageEnum.sLangEnglish, "Writes the selected items to a text file"}}, lWriter.Description)
+        Assert.DoesNotContain(lTypes, Function(t) t.ClassName = "Legacy.Reader")
+    End Sub
+
+    <Fact>
+    Public Sub CreatePluginWrapsTheOlderImportPlugin()
+        Dim lFile = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(lFile, {"first", "second"})
+
+        Dim lReader = mPlugins.CreatePlugin("Legacy.Reader")
+
+        Assert.False(lReader.IsNETPlugin)
+        Assert.NotEmpty(lReader.ImportFileMask)
+        Assert.Equal({"first", "second"}, lReader.ImportData(Nothing, lFile))
+        Assert.Null(lReader.ExportData(Nothing, {"item"}, lFile))
+    End Sub
+
+    <Fact>
+    Public Sub CreatePluginWrapsTheOlderExportPluginUntilItIsDisposed()
+        Dim lFile = IO.Path.GetTempFileName()
+        Dim lItems = {"one", "two"}
+
+        Dim lWriter = mPlugins.CreatePlugin("Legacy.Writer")
+
+        Assert.Equal("", lWriter.ImportFileMask)
+        Assert.True(lWriter.SetOptions(Nothing, lItems))
+        lWriter.ExportData(Nothing, lItems, lFile)
+        Assert.Equal(lItems, IO.File.ReadAllLines(lFile))
+        CType(lWriter, IDisposable).Dispose()
+        Assert.Null(lWriter.ExportData(Nothing, lItems, lFile))
+    End Sub
+
+    <Fact>
+    Public Sub LateBoundCreatePluginCallsTheObjectsCreatePlugin()
+        Dim lReader = SAFPlugin6Functions.CreatePlugin(CreateObject("Legacy.DefaultPlugin"), "Reader", SAFLanguageEnum.sLangEnglish)
+
+        Assert.IsAssignableFrom(Of ISAFImport)(lReader)
+        Assert.Throws(Of MissingMemberException)(Function() SAFPlugin6Functions.CreatePlugin(New Object, "Reader", SAFLanguageEnum.sLangEnglish))
+    End Sub
+
+End Class
