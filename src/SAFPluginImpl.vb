@@ -165,8 +165,10 @@ Public Class SAFPluginImpl
         End If
 
         If lPluginAssembly IsNot Nothing Then
-            lPlugin = lPluginAssembly.CreateInstance(lTypeName, True)
-            lSAFPlugin = lPlugin.CreatePlugin(Mid$(Name, InStr(Name, ".") + 1), Language)
+            ' A missing type, or one that does not implement ISAFPluginNET, leaves lPlugin as
+            ' Nothing, so the older component plugin is tried.
+            lPlugin = TryCast(lPluginAssembly.CreateInstance(lTypeName, True), ISAFPluginNET)
+            If lPlugin IsNot Nothing Then lSAFPlugin = lPlugin.CreatePlugin(Mid$(Name, InStr(Name, ".") + 1), Language)
         End If
 
         If lSAFPlugin Is Nothing Then 'Not a .net plugin

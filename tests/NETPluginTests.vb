@@ -28,6 +28,8 @@ Public Class NETPluginTests
     <Fact>
     Public Sub CreatePluginOfANameThatNothingAnswersGivesNothing()
         Assert.Null(mPlugins.CreatePlugin("Missing.Reader"))
+        ' SAFTypeLib.dll is a .NET assembly beside the library without a DefaultPlugin.
+        Assert.Null(mPlugins.CreatePlugin("SAFTypeLib.Reader"))
     End Sub
 
 End Class
