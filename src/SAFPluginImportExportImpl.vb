@@ -70,9 +70,9 @@ Public Class SAFPluginImportExportImpl
         Get
             If mPluginExport IsNot Nothing Then
                 Return mPluginExport.Properties
-            Else
+            ElseIf mPluginImport IsNot Nothing Then
                 ' The getter prefers the export plugin and reads from the import plugin only when
-                ' there is no export plugin.
+                ' there is no export plugin. With neither, the result is the default, Nothing.
                 Return mPluginImport.Properties
             End If
         End Get

@@ -28,6 +28,7 @@ Public Class ComponentPluginTests
         Assert.NotEmpty(lReader.ImportFileMask)
         Assert.Equal({"first", "second"}, lReader.ImportData(Nothing, lFile))
         Assert.Null(lReader.ExportData(Nothing, {"item"}, lFile))
+        Assert.Null(mPlugins.CreatePlugin("Legacy.Unknown").Properties)
     End Sub
 
     <Fact>
