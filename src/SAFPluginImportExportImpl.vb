@@ -104,7 +104,9 @@ Public Class SAFPluginImportExportImpl
         ' Foo.DefaultPlugin, and Bar is the class passed to CreatePlugin.
         Try
             lVB6Object = CreateObject(Left$(Name, InStr(Name, ".")) & "DefaultPlugin")
-            lPlugin = CType(lVB6Object, ISAFPlugin)
+            ' An object without ISAFPlugin, such as a VB6 class, leaves lPlugin as Nothing and is
+            ' called late bound below.
+            lPlugin = TryCast(lVB6Object, ISAFPlugin)
         Catch ex As Exception
             lException = ex
             lPlugin = Nothing
@@ -142,7 +144,7 @@ Public Class SAFPluginImportExportImpl
                 mPluginImport = CType(lPluginObj, ISAFImport)
                 isInitialized = True
             End If
-            Marshal.FinalReleaseComObject(lPlugin)
+            Marshal.FinalReleaseComObject(oEng)
             lPlugin = Nothing
         End If
     End Sub

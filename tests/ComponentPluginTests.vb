@@ -48,10 +48,23 @@ Public Class ComponentPluginTests
 
     <Fact>
     Public Sub LateBoundCreatePluginCallsTheObjectsCreatePlugin()
+        Dim lFile = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(lFile, {"first"})
         Dim lReader = SAFPlugin6Functions.CreatePlugin(CreateObject("Legacy.DefaultPlugin"), "Reader", SAFLanguageEnum.sLangEnglish)
 
         Assert.IsAssignableFrom(Of ISAFImport)(lReader)
         Assert.Throws(Of MissingMemberException)(Function() SAFPlugin6Functions.CreatePlugin(New Object, "Reader", SAFLanguageEnum.sLangEnglish))
+        Assert.Equal({"first"}, mPlugins.CreatePlugin("Late.Reader").ImportData(Nothing, lFile))
     End Sub
 
+End Class
+
+''' <summary>
+''' A plugin library like a VB6 class: its CreatePlugin is reached only by name.
+''' </summary>
+<Runtime.InteropServices.ProgId("Late.DefaultPlugin")>
+Public Class LateDefaultPlugin
+    Public Function CreatePlugin(ByVal Name As String, ByVal Language As SAFLanguageEnum) As Object
+        Return CreateObject("Legacy.DefaultPlugin").CreatePlugin(Name, Language)
+    End Function
 End Class

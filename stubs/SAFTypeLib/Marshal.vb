@@ -5,9 +5,11 @@
 ' calls the real Marshal.
 Public Class Marshal
     ''' <summary>
-    ''' Returns 0, the reference count that COM gives after a final release.
+    ''' Returns 0, the reference count that COM gives after a final release, and throws
+    ''' ArgumentNullException for Nothing, as COM's release does.
     ''' </summary>
     Public Shared Function FinalReleaseComObject(ByVal o As Object) As Integer
+        If o Is Nothing Then Throw New ArgumentNullException(NameOf(o))
         Return 0
     End Function
 End Class
