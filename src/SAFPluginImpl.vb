@@ -22,7 +22,7 @@ Public Class SAFPluginImpl
         Dim lSAFPlugins As ISAFPlugin = Nothing
         Dim lVB6PluginsCol As ISAFCollection = Nothing
         Dim lPluginTypeInfo As IPluginTypeInfoNET
-        Dim lVB6PluginTypes As HashSet(Of IPluginTypeInfoNET) = Nothing
+        Dim lPluginTypes As HashSet(Of IPluginTypeInfoNET) = Nothing
         Dim lVB6PluginTypeClasses As List(Of String) = Nothing
         Dim lClassName As String
         Dim lDir As String
@@ -36,7 +36,7 @@ Public Class SAFPluginImpl
         lDir = Reflection.Assembly.GetAssembly(GetType(SAFPluginImpl)).Location
         ' Keeps the trailing directory separator, so a file name can be appended directly.
         lDir = Left$(lDir, InStrRev(lDir, IO.Path.DirectorySeparatorChar, , vbTextCompare))
-        lVB6PluginTypes = New HashSet(Of IPluginTypeInfoNET)
+        lPluginTypes = New HashSet(Of IPluginTypeInfoNET)
         lVB6PluginTypeClasses = New List(Of String)
 
         For Each lSAFPluginFile In System.IO.Directory.GetFiles(lDir, "*.dll", IO.SearchOption.TopDirectoryOnly)
@@ -78,7 +78,7 @@ Public Class SAFPluginImpl
                         'Get plugin types
                         For Each lPluginTypeInfo In lPlugin.PluginTypes
                             lPluginTypeInfo.IsNETPlugin = True
-                            lVB6PluginTypes.Add(lPluginTypeInfo)
+                            lPluginTypes.Add(lPluginTypeInfo)
                             ' Entries are stored upper case because List.Contains compares
                             ' exactly, and the lookup below upper-cases in the same way.
                             If lPluginTypeInfo.ClassToReplace = "" Then
@@ -115,7 +115,7 @@ Public Class SAFPluginImpl
                     lPluginType = CType(lPluginDetail, IPluginTypeInfo)
                     If Not lVB6PluginTypeClasses.Contains(lPluginType.ClassName.ToUpper) Then 'No .net plugin detected for this plugin type, add it to the list of available plugins
                         lPluginTypeInfo = GetPluginType(lPluginType)
-                        lVB6PluginTypes.Add(lPluginTypeInfo)
+                        lPluginTypes.Add(lPluginTypeInfo)
                     End If
                 Next
             End If
@@ -127,26 +127,26 @@ Public Class SAFPluginImpl
 
         ' The set compares its entries by reference, so two entries with the same class name both
         ' stay in it.
-        Return lVB6PluginTypes
+        Return lPluginTypes
     End Function
 
     Private Function CreatePlugin(ByVal Name As String, Optional ByVal Language As SAFLanguageEnum = SAFLanguageEnum.sLangEnglish) As ISAFImportExportNET Implements ISAFPluginNET.CreatePlugin
 
         Dim lPlugin As ISAFPluginNET = Nothing
         Dim lPluginFile As String
-        Dim lFileName As String
+        Dim lDir As String
 
         Dim lSAFPlugin As ISAFImportExportNET = Nothing
         Dim lPluginAssembly As Reflection.Assembly = Nothing
         Dim lTypeName As String
 
         'Try to get the .net plugin if it exists
-        lFileName = Reflection.Assembly.GetAssembly(GetType(SAFPluginImpl)).Location
-        lFileName = Left$(lFileName, InStrRev(lFileName, IO.Path.DirectorySeparatorChar, , vbTextCompare))
+        lDir = Reflection.Assembly.GetAssembly(GetType(SAFPluginImpl)).Location
+        lDir = Left$(lDir, InStrRev(lDir, IO.Path.DirectorySeparatorChar, , vbTextCompare))
         ' Name is expected as Library.Class. For example, Foo.Bar gives Foo.dll in this folder,
         ' type Mellaria.SAF.Foo.DefaultPlugin, and class name Bar passed to the plugin.
         lPluginFile = Left$(Name, InStr(Name, ".")) & "dll"
-        lPluginFile = lFileName & lPluginFile
+        lPluginFile = lDir & lPluginFile
 
         lTypeName = "Mellaria.SAF." & Left$(Name, InStr(Name, ".")) & "DefaultPlugin"
 
