@@ -97,7 +97,6 @@ Public Class SAFPluginImportExportImpl
     Public Sub New(ByVal Name As String, ByVal Lang As SAFLanguageEnum)
         Dim lPlugin As ISAFPlugin
         Dim lVB6Object As Object
-        Dim lException As Exception
         Dim lPluginObj As Object
 
         ' The ProgID is built like the file name in SAFPluginImpl. For example, Foo.Bar creates
@@ -108,11 +107,10 @@ Public Class SAFPluginImportExportImpl
             ' called late bound below.
             lPlugin = TryCast(lVB6Object, ISAFPlugin)
         Catch ex As Exception
-            lException = ex
             lPlugin = Nothing
             isInitialized = False
             ' A creation failure is passed on to the caller, so no half-built wrapper is returned.
-            Throw lException
+            Throw ex
         End Try
 
         If lPlugin IsNot Nothing Then
@@ -133,10 +131,9 @@ Public Class SAFPluginImportExportImpl
             lPlugin = Nothing
         ElseIf lVB6Object IsNot Nothing Then
             'Not a VB6 class  - This code is a workaround for issues trying to create a com object of a VB6 class
-            Dim oEng = lVB6Object
             ' The call is made late bound by name, with the same class name and language as the
             ' early-bound path.
-            lPluginObj = DispatchUtility.InvokeComMethod(oEng, "CreatePlugin", Mid$(Name, InStr(Name, ".") + 1), Lang)
+            lPluginObj = DispatchUtility.InvokeComMethod(lVB6Object, "CreatePlugin", Mid$(Name, InStr(Name, ".") + 1), Lang)
             If TypeOf lPluginObj Is ISAFExport Then
                 mPluginExport = CType(lPluginObj, ISAFExport)
                 isInitialized = True
@@ -144,7 +141,7 @@ Public Class SAFPluginImportExportImpl
                 mPluginImport = CType(lPluginObj, ISAFImport)
                 isInitialized = True
             End If
-            Marshal.FinalReleaseComObject(oEng)
+            Marshal.FinalReleaseComObject(lVB6Object)
             lPlugin = Nothing
         End If
     End Sub
